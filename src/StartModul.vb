@@ -36,7 +36,7 @@ Module StartModul
             lic.extract_lizinfo(licence.Trim)
             GlobalVars.customer = lic.customer
             noOfLicences = CInt(lic.NoOfLicences)
-            licensString = licence.Trim
+            licenceString = licence.Trim
             ' This is called before the flags are read. Its date is compared with Now further
             ' down.
             buf_maxBekanntAB = handleDownGradesLandesbesoldung()
