@@ -2,7 +2,8 @@
 ' An "Access database" (.mdb/.accdb) is an SQLite file at the same path, opened through
 ' Microsoft.Data.Sqlite; the file must exist, the password is ignored. An Excel workbook
 ' (.xls/.xlsx/.xlsm/.xlsb with "Excel" in Extended Properties) is read with ExcelDataReader into an
-' in-memory SQLite database: one table per sheet named "<sheet>$", columns F1..Fn (HDR=No).
+' in-memory SQLite database: one table per sheet named "<sheet>$", columns F1..Fn (HDR=No), each typed by
+' most of its cells as Jet does (a cell of another type reads as Null).
 ' Mapped from Jet: text joined with "+" (the project's SQL uses "+" on text only), the functions
 ' isnumeric and Day, backslashes in the file path.
 Imports System.Data.Common
@@ -55,34 +56,48 @@ Namespace OleDb
             Return New OleDbCommand("", Me)
         End Function
 
-        'jedes Blatt wird eine Tabelle "<Blatt>$" mit den Spalten F1..Fn, die Werte wie im Blatt
+        'jedes Blatt wird eine Tabelle "<Blatt>$" mit den Spalten F1..Fn; wie bei Jet hat eine Spalte
+        'den Typ der meisten ihrer Zellen, und eine Zelle anderen Typs bleibt leer
         Private Sub ladeArbeitsmappe()
             Using stream As FileStream = File.Open(excelFile, FileMode.Open, FileAccess.Read)
                 Using reader As IExcelDataReader = ExcelReaderFactory.CreateReader(stream)
                     Do
+                        Dim zeilen As New List(Of Object())
+                        While reader.Read()
+                            zeilen.Add(Enumerable.Range(0, reader.FieldCount).Select(Function(i) reader.GetValue(i)).ToArray())
+                        End While
                         Dim n As Integer = Math.Max(reader.FieldCount, 1)
+                        Dim typen(n - 1) As String
                         Dim spalten(n - 1) As String
-                        Dim werte(n - 1) As String
                         For i As Integer = 0 To n - 1
-                            spalten(i) = "F" & (i + 1)
-                            werte(i) = "@F" & (i + 1)
+                            Dim j As Integer = i
+                            typen(i) = zeilen.Where(Function(z) j < z.Length AndAlso z(j) IsNot Nothing).GroupBy(Function(z) typ(z(j))) _
+                                .OrderByDescending(Function(g) g.Count()).Select(Function(g) g.Key).DefaultIfEmpty("TEXT").First()
+                            spalten(i) = "F" & (i + 1) & " " & typen(i)
                         Next
                         Dim tabelle As String = "[" & reader.Name & "$]"
                         Using cmd As New SqliteCommand("CREATE TABLE " & tabelle & " (" & String.Join(",", spalten) & ")", Me)
                             cmd.ExecuteNonQuery()
-                            cmd.CommandText = "INSERT INTO " & tabelle & " VALUES (" & String.Join(",", werte) & ")"
-                            While reader.Read()
+                            cmd.CommandText = "INSERT INTO " & tabelle & " VALUES (" & String.Join(",", Enumerable.Range(1, n).Select(Function(i) "@F" & i)) & ")"
+                            For Each zeile As Object() In zeilen
                                 cmd.Parameters.Clear()
                                 For i As Integer = 0 To n - 1
-                                    cmd.Parameters.AddWithValue(werte(i), If(i < reader.FieldCount AndAlso reader.GetValue(i) IsNot Nothing, reader.GetValue(i), DBNull.Value))
+                                    Dim passt As Boolean = i < zeile.Length AndAlso zeile(i) IsNot Nothing AndAlso typ(zeile(i)) = typen(i)
+                                    cmd.Parameters.AddWithValue("@F" & (i + 1), If(passt, zeile(i), DBNull.Value))
                                 Next
                                 cmd.ExecuteNonQuery()
-                            End While
+                            Next
                         End Using
                     Loop While reader.NextResult()
                 End Using
             End Using
         End Sub
+
+        Private Shared Function typ(ByVal wert As Object) As String
+            If TypeOf wert Is Double Then Return "REAL"
+            If TypeOf wert Is Date Then Return "DATETIME"
+            Return "TEXT"
+        End Function
 
         ''' <summary>
         ''' Only the table list (a row with TABLE_NAME per table or sheet) is served.
