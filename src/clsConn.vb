@@ -310,25 +310,7 @@
     Friend Function CallSP(ByVal SPName As String, Optional ByVal pArr As Array = Nothing, Optional ByVal leaveConnOpen As Boolean = False) As Object
         '
         Dim cmd As IDbCommand = providerFactory.GetCommand(privProvider, SPName, privCN)
-        Dim pr As IDbDataParameter
-        Dim i As Integer
-        '
-        If Not pArr Is Nothing Then
-            'Länge des Array ermitteln und Parameter aufbauen
-            For i = 0 To UBound(pArr, 1)
-                If Not pArr(i, 0) Is Nothing Then
-                    pr = providerFactory.GetParameter(privProvider _
-                        , CStr(pArr(i, 0)) _
-                        , CInt(pArr(i, 2)) _
-                        , pArr(i, 1))
-                    '
-                    pr.Direction = CInt(pArr(i, 3))
-                    '
-                    cmd.Parameters.Add(pr)
-                End If
-                '
-            Next
-        End If
+        AddParameters(cmd, pArr)
 
         Try
 
@@ -350,6 +332,29 @@
         End Try
         '
     End Function
+
+    'Parameter aus pArr (je Zeile Name, Wert, Typ, Richtung) an den Befehl hängen
+    Friend Sub AddParameters(ByVal cmd As IDbCommand, ByVal pArr As Array)
+        Dim pr As IDbDataParameter
+        Dim i As Integer
+        '
+        If Not pArr Is Nothing Then
+            'Länge des Array ermitteln und Parameter aufbauen
+            For i = 0 To UBound(pArr, 1)
+                If Not pArr(i, 0) Is Nothing Then
+                    pr = providerFactory.GetParameter(privProvider _
+                        , CStr(pArr(i, 0)) _
+                        , CInt(pArr(i, 2)) _
+                        , pArr(i, 1))
+                    '
+                    pr.Direction = CInt(pArr(i, 3))
+                    '
+                    cmd.Parameters.Add(pr)
+                End If
+                '
+            Next
+        End If
+    End Sub
     '
     Friend Function GetConnStr() As String
         GetConnStr = privConnStr

@@ -21,17 +21,8 @@ Friend Class clsMultiDS
     Friend Sub Add(ByVal sql As String, ByVal tableName As String, Optional ByVal isStoredProcedure As Boolean = False, Optional ByVal pArr As Array = Nothing, Optional ByVal leaveConnOpen As Boolean = False)
         Dim da As DbDataAdapter = providerFactory.GetDataAdapter(conn.Provider)
         Dim cmd As IDbCommand = providerFactory.GetCommand(conn.Provider, sql, conn.Conn)
-        Dim i As Integer
         If isStoredProcedure Then cmd.CommandType = CommandType.StoredProcedure
-        If Not pArr Is Nothing Then
-            For i = 0 To UBound(pArr, 1)
-                If Not pArr(i, 0) Is Nothing Then
-                    Dim pr As IDbDataParameter = providerFactory.GetParameter(conn.Provider, CStr(pArr(i, 0)), CInt(pArr(i, 2)), pArr(i, 1))
-                    pr.Direction = CInt(pArr(i, 3))
-                    cmd.Parameters.Add(pr)
-                End If
-            Next
-        End If
+        conn.AddParameters(cmd, pArr)
         da.SelectCommand = cmd
         'der Befehlsgenerator hängt sich an den Adapter und liefert Insert/Update/Delete für Update
         providerFactory.GetCommandBuilder(conn.Provider, da)

@@ -23,14 +23,8 @@ Public Module providerFactory
     End Function
 
     Friend Function GetParameter(ByVal provider As AdoNetProvider, ByVal name As String, ByVal type As SqlDbType, Optional ByVal value As Object = Nothing) As IDbDataParameter
-        Dim pr As IDbDataParameter
-        If provider = AdoNetProvider.SQLClient Then
-            pr = New SqlParameter(name, type)
-        Else
-            pr = New OleDb.OleDbParameter(name, value)
-        End If
-        pr.Value = value
-        Return pr
+        If provider = AdoNetProvider.SQLClient Then Return New SqlParameter(name, type) With {.Value = value}
+        Return New OleDb.OleDbParameter(name, value)
     End Function
 
     Friend Function GetDataAdapter(ByVal provider As AdoNetProvider) As DbDataAdapter
