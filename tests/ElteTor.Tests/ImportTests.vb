@@ -28,6 +28,7 @@ Public Class ImportTests
     <Theory>
     <InlineData("schluessel.xlsx")>
     <InlineData("schluessel.xls")>
+    <InlineData("schluessel.xlsb")>
     Public Sub Excel_Schluessel_aus_Tabelle1(ByVal datei As String)
         Dim ds As dsProduktaufteilung = doReadProduktSchluessel(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Daten", datei))
         Dim dt As DataTable = ds.Tables("Produktverteilung")
