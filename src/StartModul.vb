@@ -539,6 +539,7 @@ Module StartModul
             ' Only an Access database is a file, so no file check is made for other servers.
             If Not File.Exists(DATA_MDB) Then
                 dataBaseErrorText = "Die Datei '" & DATA_MDB & "' wurde nicht gefunden!"
+                GoTo err
             End If
         End If
 
@@ -771,10 +772,12 @@ err3:
                                    "Benutzen Sie ggf. das Menü 'Bestand->Import/Export->Daten aus NORRERIO4 importieren' um " &
                                    "die Daten zu übernehmen.", MsgBoxStyle.Exclamation, header)
                             pfadAnwDB = ""
+                            mdbIstAngegeben = False
                         Case 2
                             MsgBox("Die Datei '" & commandString & "' ist" & _
                                    " KEINE NORRERIO 5 Datenbank!" & vbNewLine & vbNewLine & ret("message"), MsgBoxStyle.Exclamation, header)
                             pfadAnwDB = ""
+                            mdbIstAngegeben = False
                     End Select
                     On Error GoTo 0
                 Case Else
@@ -1188,7 +1191,7 @@ ende:
         On Error Resume Next
         Dim mulitds As New clsMultiDS("select * from mandant where 1=2", "mandant", norrerio5Conn, False, Nothing, False)
         Dim mand As DataTable = mulitds.DataTable("mandant")
-        If Not mand.Columns.Contains("RenteAb") Then
+        If mand.Columns.Contains("RenteAb") Then
             norrerio5Conn.CallSQL("alter table Person Alter Column RenteAb Text(10)", True, True)
             norrerio5Conn.CallSQL("alter table Mandant Alter Column RenteAb Text(10)", True, True)
         End If
@@ -1245,7 +1248,7 @@ ende:
         On Error Resume Next
         Dim mulitds As New clsMultiDS("select * from PersErg where 1=2", "PersErg", norrerio5Conn, False, Nothing, False)
         Dim ps As DataTable = mulitds.DataTable("PersErg")
-        If Not ps.Columns.Contains("berechnungsvariante") Then
+        If ps.Columns.Contains("berechnungsvariante") Then
             norrerio5Conn.CallSQL("alter table PersErg alter Column berechnungsvariante Text(40)", True, True)
         End If
     End Sub

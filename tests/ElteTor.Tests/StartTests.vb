@@ -25,9 +25,9 @@ Public Class StartTests
         Assert.Equal({verzeichnis & "\norrerio5.mdb", "/opt/prog"}, {DATA_MDB, CRX_LIB})
         Assert.True(File.Exists(DATA_MDB))
         Assert.Equal(getProgramData() & "\Daten\hprhn.mdb", DATA_MDB_RTN)
-        abfrage(mdb, "UPDATE Syspar SET Wert = '40'")
-        Assert.Contains("NORRERIO-4", meldungen(Sub() setDatabasesPath(mdb)).Single())
-        Assert.Equal(getProgramData() & "\Daten", DATA_LIB)
+        Dim alt As String = neueDatenbank(Path.Combine(verzeichnis, "alt.mdb"), "UPDATE Syspar SET Wert = '40'")
+        Assert.Contains("NORRERIO-4", meldungen(Sub() setDatabasesPath(alt)).Single())
+        Assert.Equal({getProgramData() & "\Daten", mdb, mdb}, {DATA_LIB, DATA_MDB, ElteTor.My.MySettings.Default.LetzteDatenbank})
     End Sub
 
     <Fact>
@@ -42,6 +42,9 @@ Public Class StartTests
     <Fact>
     Public Sub Alte_Datenbank_wird_beim_Start_aktualisiert_und_beim_Schliessen_die_Ansicht_gespeichert()
         abfrage(mdb, "UPDATE Syspar SET Wert = '50'; INSERT INTO Benutzer (Datum) VALUES ('" & Format(Today, "yyyy-MM-dd") & "'), ('" & Format(Today.AddDays(-1), "yyyy-MM-dd") & "')")
+        DATA_MDB = Path.Combine(verzeichnis, "fehlt.mdb")
+        Assert.Contains("Anwendungsdatenbank", meldungen(Sub() checkDatabases(getJetConn(mdb), Nothing, -1)).Single())
+        Assert.Equal("50", abfrage(mdb, "SELECT Wert FROM Syspar WHERE Code = 'Release'"))
         Dim fenster As frmBestand = startFenster(mdb)
         Assert.Equal(mdb, fenster.StatusStripDatenbank.Text)
         Assert.Equal("131", abfrage(mdb, "SELECT Wert FROM Syspar WHERE Code = 'Release'"))
