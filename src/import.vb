@@ -6,7 +6,7 @@ Module import
     Private Class entry
         Friend persnr As String
         Friend mandant As String
-        Friend prozent As Single
+        Friend prozent As Double
     End Class
     ''' <summary>
     ''' liest den Produkt-Schlüssel
@@ -24,8 +24,8 @@ Module import
         End If
         Dim isExcel As Boolean
         Dim isCSV As Boolean
-        ' The extension test is case-sensitive, so ".XLSX" is read as text.
-        If impPath.EndsWith(".xls") Or impPath.EndsWith(".xlsx") Or impPath.EndsWith(".xlsb") Or impPath.EndsWith(".xlsm") Then
+        Dim endung As String = Path.GetExtension(impPath).ToLower
+        If endung.EndsWith(".xls") Or endung.EndsWith(".xlsx") Or endung.EndsWith(".xlsb") Or endung.EndsWith(".xlsm") Then
             isExcel = True
             isCSV = False
         Else
@@ -37,15 +37,15 @@ Module import
             Dim arbeitsblatt As String = ""
 
             Dim con As OleDb.OleDbConnection
-            If impPath.EndsWith(".xlsx") Then
+            If endung.EndsWith(".xlsx") Then
                 con = New OleDb.OleDbConnection("provider=Microsoft.ACE.OLEDB.12.0;" & _
                                         "data source=" & impPath & _
                                         ";Extended Properties=""Excel 12.0 Xml;HDR=No;"";")
-            ElseIf impPath.EndsWith(".xlsb") Then
+            ElseIf endung.EndsWith(".xlsb") Then
                 con = New OleDb.OleDbConnection("provider=Microsoft.ACE.OLEDB.12.0;" & _
                                                                      "data source=" & impPath & _
                                                                      ";Extended Properties=""Excel 12.0;HDR=No;"";")
-            ElseIf impPath.EndsWith(".xlsm") Then
+            ElseIf endung.EndsWith(".xlsm") Then
                 con = New OleDb.OleDbConnection("provider=Microsoft.ACE.OLEDB.12.0;" & _
                                         "data source=" & impPath & _
                                         ";Extended Properties=""Excel 12.0 Macro;HDR=No;"";")
@@ -79,11 +79,13 @@ Module import
             Next
             If arbeitsblatt = "" Then
                 MsgBox("Das Arbeitsblatt 'Tabelle1' wurde nicht gefunden.", , Nothing)
+                con.Close()
                 Return Nothing
             End If
             ds = getDataSetFromExcel(impPath, arbeitsblatt, con)
 
             con.Close()
+            If ds Is Nothing Then Return Nothing
 
         Else
             ds = New dsProduktaufteilung
@@ -102,9 +104,9 @@ Module import
                     str = sr.ReadLine
                     If str.IndexOf(";") > -1 Then
                         zeile = str.Split(";")
-                        ' Every line with a semicolon needs at least six fields. Lines whose sixth
-                        ' field is not numeric, such as a header, are skipped.
-                        persnr = zeile(5)
+                        ' Lines with fewer than six fields, or whose sixth field is not numeric,
+                        ' such as a header, are skipped.
+                        persnr = If(zeile.Length > 5, zeile(5), "")
                         If IsNumeric(persnr) Then
                             dr = dt.NewRow
                             dt.Rows.Add(dr)
@@ -114,7 +116,7 @@ Module import
                                 If zeile(6).Trim = "" And Not zeile(9).Trim = "" Then
                                     zeile(6) = zeile(9)
                                 End If
-                                If zeile.Length > 10 AndAlso zeile(7).Trim = "" And Not zeile(10).Trim = "" Then
+                                If zeile.Length > 10 AndAlso zeile(7).Trim = "" AndAlso Not zeile(10).Trim = "" Then
                                     zeile(7) = zeile(10)
                                 End If
                             End If
@@ -246,22 +248,22 @@ Module import
         Application.DoEvents()
         For Each dr In dt.Rows
             Application.DoEvents()
-            If Not col.Contains("x" & dr.Item("Persnr") & dr.Item("mandantennummer")) Then
+            If Not col.Contains("x" & dr.Item("Persnr") & "|" & dr.Item("mandantennummer")) Then
                 ent = New entry
                 ent.persnr = dr.Item("Persnr")
                 ent.mandant = dr.Item("mandantennummer")
                 ent.prozent = dr.Item("prozent")
-                col.Add(ent, "x" & dr.Item("Persnr") & dr.Item("mandantennummer"))
+                col.Add(ent, "x" & dr.Item("Persnr") & "|" & dr.Item("mandantennummer"))
             Else
-                ent = col.Item("x" & dr.Item("Persnr") & dr.Item("mandantennummer"))
+                ent = col.Item("x" & dr.Item("Persnr") & "|" & dr.Item("mandantennummer"))
                 ent.prozent += dr.Item("prozent")
             End If
         Next
         Dim i As Integer
         For i = 1 To col.Count
             ent = col.Item(i)
-            ' prozent is a Single, so the sum is compared without any tolerance.
-            If Not ent.prozent = 100 Then
+            ' The sum is rounded before the comparison, so fractional shares such as thirds pass.
+            If Not Math.Round(ent.prozent, 6) = 100 Then
                 If MsgBox("Die Summe zur Verteilung bei Person " & ent.persnr & " im Mandant " & ent.mandant & " ergibt " & ent.prozent & "%. Bitte geben Sie immer eine Summe von 100% an.", MsgBoxStyle.Information Or MsgBoxStyle.OkCancel, header) = MsgBoxResult.Cancel Then
                     Return False
                 End If

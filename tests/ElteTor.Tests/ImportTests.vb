@@ -40,14 +40,23 @@ Public Class ImportTests
     End Sub
 
     <Fact>
+    Public Sub Excel_Lesefehler_wird_gemeldet()
+        Dim ds As New dsProduktaufteilung
+        Assert.Single(meldungen(Sub() ds = doReadProduktSchluessel(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "Daten", "fuenf_spalten.xlsx"))))
+        Assert.Null(ds)
+    End Sub
+
+    <Fact>
     Public Sub CSV_Kopf_ueberspringen_Felder_9_10_und_Datum()
         Dim ds As dsProduktaufteilung = doReadProduktSchluessel(csvSchluessel(
             "Persnr;Name;Vorname;Gebdat;Mandant;Produktnummer;Produkt;Prozent",
             "Hinweis ohne Trenner",
             "4711;Meier;Max;1960-05-01;12;1;Produkt A;50",
-            "4711;Meier;Max;unbekannt;12;2; ; ;x;Produkt B;50"))
+            "4711;Meier;Max;unbekannt;12;2; ; ;x;Produkt B;50",
+            "4712;Huber;Eva;1965-03-02;12;1; ;100;x;Produkt A"))
         Dim dt As DataTable = ds.Tables("Produktverteilung")
-        Assert.Equal(2, dt.Rows.Count)
+        Assert.Equal(3, dt.Rows.Count)
+        Assert.Equal({"Produkt A", "100"}, {dt.Rows(2)("Produkt"), dt.Rows(2)("prozent") & ""})
         Assert.Equal(#5/1/1960#, dt.Rows(0)("Gebdat"))
         Assert.Equal(DBNull.Value, dt.Rows(1)("Gebdat"))
         Assert.Equal({"Produkt B", "50", "4711  Meier, Max", "124711"},
