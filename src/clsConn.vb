@@ -175,6 +175,7 @@
 
         Catch ex As AccessViolationException
             Console.WriteLine(ex.Message)
+            Return ex
         Catch ex As Exception
             Return ex
         Finally

@@ -292,6 +292,7 @@ Module sysparFNC
                     dvSparAccess.RowFilter = "code='" & drSpar("code") & "'"
                     If dvSparAccess.Count = 0 Then
                         drSparAccess = dtSparAccess.NewRow()
+                        drSparAccess("code") = drSpar("code")
                         dtSparAccess.Rows.Add(drSparAccess)
                     Else
                         drSparAccess = dvSparAccess.Item(0).Row
@@ -301,7 +302,7 @@ Module sysparFNC
                         ' Release is only raised here, never lowered, so a higher stored value is
                         ' kept.
                         Case "Release"
-                            If drSpar("wert") > drSparAccess("wert") Then
+                            If Val(drSpar("wert") & "") > Val(drSparAccess("wert") & "") Then
                                 drSparAccess("wert") = drSpar("wert")
                             End If
                         Case Else
