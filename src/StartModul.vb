@@ -890,13 +890,13 @@ Err_out:
 
         ' The column layout of grdErgebnis is stored either for the whole database in SysPar or
         ' for one client in Mandant.Ansicht. The SysPar value AnsichtJeDB chooses which.
-        Dim jetztDB As Boolean
+        Dim ansichtJeDB As Boolean
         Dim ret As String
         Dim headerarr() As String
-        Dim mathRow As DataRow = Nothing
+        Dim mandantRow As DataRow = Nothing
 
         ret = ""
-        jetztDB = CBool(sysparFNC.getSysPar("AnsichtJeDB", True))
+        ansichtJeDB = CBool(sysparFNC.getSysPar("AnsichtJeDB", True))
 
         Try
 
@@ -914,7 +914,7 @@ Err_out:
                 ret = Join(headerarr, ";")
                 If Err.Number = 0 Then
 
-                    If jetztDB Then
+                    If ansichtJeDB Then
                         Dim SysParFelder As New Collection
                         Dim SysParWerte As New Collection
                         For i As Integer = 0 To headerarr.Length - 1
@@ -929,7 +929,7 @@ Err_out:
                 End If
             End If
 
-            If Not jetztDB Then
+            If Not ansichtJeDB Then
 
 
                 ' IsNumeric keeps anything but a number out of the id in the query text. An empty
@@ -943,11 +943,11 @@ Err_out:
 
                     mandantDt = multiDs.DataTable("Mandant")
                     If mandantDt.Rows.Count = 1 Then
-                        mathRow = mandantDt.Rows(0)
+                        mandantRow = mandantDt.Rows(0)
                         ' The row is written only when the stored text differs. Appending ""
                         ' treats a Null value as empty.
-                        If mathRow("Ansicht") & "" <> ret Then
-                            mathRow("Ansicht") = ret
+                        If mandantRow("Ansicht") & "" <> ret Then
+                            mandantRow("Ansicht") = ret
                             multiDs.Update("Mandant")
                         End If
                     End If
@@ -1407,10 +1407,10 @@ ende:
     End Sub
     Friend Sub convertDBto86(ByVal norrerio5Conn As clsConn)
         On Error Resume Next
-        Dim perstw As DataTable
+        Dim persErgZinsen As DataTable
         Dim multids As New clsMultiDS("select * from persergzinsen where 1=2", "persergzinsen", norrerio5Conn, False, Nothing, False)
-        perstw = multids.DataTable("persergzinsen")
-        If Not perstw.Columns.Contains("tw92") Then
+        persErgZinsen = multids.DataTable("persergzinsen")
+        If Not persErgZinsen.Columns.Contains("tw92") Then
             norrerio5Conn.CallSQL("alter table persergzinsen add tw92 single", True, False)
         End If
     End Sub
@@ -1444,10 +1444,10 @@ ende:
     Friend Sub convertDBto91(ByVal norrerio5Conn As clsConn)
         ' There is no error trap here, so errors go back to the caller. The TORLALIN column is
         ' added only when the Mandant column was missing, and it needs bausteineTORLALIN to exist.
-        Dim perserg As DataTable
+        Dim mandant As DataTable
         Dim multids As New clsMultiDS("select * from mandant where 1=2", "mandant", norrerio5Conn, False, Nothing, False)
-        perserg = multids.DataTable("mandant")
-        If Not perserg.Columns.Contains("isPlanungsMandant") Then
+        mandant = multids.DataTable("mandant")
+        If Not mandant.Columns.Contains("isPlanungsMandant") Then
             norrerio5Conn.CallSQL("alter table mandant add isPlanungsMandant bit", True, False)
             If TORLALINVersion Then
                 norrerio5Conn.CallSQL("alter table bausteineTORLALIN add isPlanung bit", True, False)
@@ -1547,10 +1547,10 @@ ende:
     End Sub
     Friend Sub convertDBto103(ByVal norrerio5Conn As clsConn)
         On Error Resume Next
-        Dim persErg As DataTable
+        Dim persTw As DataTable
         Dim multids As New clsMultiDS("Select * from perstw where 1=2", "perstw", norrerio5Conn, False, Nothing, False)
-        persErg = multids.DataTable("perstw")
-        If Not persErg.Columns.Contains("isANW") Then
+        persTw = multids.DataTable("perstw")
+        If Not persTw.Columns.Contains("isANW") Then
             norrerio5Conn.CallSQL("alter table perstw add isANW bit", True, False)
         End If
     End Sub
@@ -1646,8 +1646,8 @@ ende:
         On Error Resume Next
         Dim mulitds As New clsMultiDS("Select * from prognose where 1=2", "prognose", norrerio5Conn, False, Nothing, True)
         Dim prognose As DataTable = mulitds.DataTable("prognose")
-        Dim prgRow As DataRow
-        Dim fildsTab As DataTable
+        Dim fldInfoRow As DataRow
+        Dim fldInfo As DataTable
 
         If Not prognose.Columns.Contains("aktive") Then
             norrerio5Conn.CallSQL("alter table prognose add aktive byte", True, True)
@@ -1674,11 +1674,11 @@ ende:
         mulitds.Add("Select * from FldInfo where FldNAme='VersionGerechnet'", "FldInfo", False, Nothing, False)
         ' The FldInfo entry of VersionGerechnet follows the column that the 107 step moved to
         ' PersErg2, and it is excluded.
-        fildsTab = mulitds.DataTable("FldInfo")
-        If fildsTab.Rows.Count = 1 Then
-            prgRow = fildsTab.Rows(0)
-            prgRow("tablename") = "PersErg2"
-            prgRow("FldExcluded") = True
+        fldInfo = mulitds.DataTable("FldInfo")
+        If fldInfo.Rows.Count = 1 Then
+            fldInfoRow = fldInfo.Rows(0)
+            fldInfoRow("tablename") = "PersErg2"
+            fldInfoRow("FldExcluded") = True
             mulitds.Update("FldInfo")
         End If
 
@@ -1803,12 +1803,12 @@ ende:
     Friend Sub convertDBto121()
         'Alter column Code 
         On Error Resume Next
-        Dim errText As String
+        Dim sqlStr As String
         If norrerio5Conn.server = serverTyp.ACCESS Then
-            errText = "CREATE table PersAnrGRV (id counter primary key not null,PersId long not null," _
+            sqlStr = "CREATE table PersAnrGRV (id counter primary key not null,PersId long not null," _
                                      & "EPx single,ZFx single,monGRV single,Gehalt single,Vektor single, bt single," _
                                      & "ergGRVRentenwert single,ergGRVBBG single,ergGRVGD single, x smallint,meldung varchar(250), zusagewert single)"
-            norrerio5Conn.CallSQL(errText, True, True)
+            norrerio5Conn.CallSQL(sqlStr, True, True)
         End If
     End Sub
     Friend Sub convertDBto122()

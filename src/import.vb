@@ -91,7 +91,7 @@ Module import
             ds = New dsProduktaufteilung
             Dim dr As DataRow
             Dim zeile() As String
-            Dim persnr As String
+            Dim produktnummer As String
             Dim str As String
             Dim i As Integer
             Dim dt As DataTable
@@ -106,8 +106,8 @@ Module import
                         zeile = str.Split(";")
                         ' Lines with fewer than six fields, or whose sixth field is not numeric,
                         ' such as a header, are skipped.
-                        persnr = If(zeile.Length > 5, zeile(5), "")
-                        If IsNumeric(persnr) Then
+                        produktnummer = If(zeile.Length > 5, zeile(5), "")
+                        If IsNumeric(produktnummer) Then
                             dr = dt.NewRow
                             dt.Rows.Add(dr)
                             ' On longer lines, an empty field 6 or 7 is filled from field 9 or 10.
@@ -205,7 +205,7 @@ Module import
             ' used in the filter. With HDR=No the provider names the columns itself, so the name
             ' is not known beforehand.
             Dim col As DataColumn = ds.Tables(ds.Tables.Count - 1).Columns(5)
-            ' Only rows whose sixth column (the personnel number, as in the text branch) is
+            ' Only rows whose sixth column (the product number, as in the text branch) is
             ' numeric are kept. This drops the header and blank rows.
             daXls.SelectCommand = providerFactory.GetCommand(providerFactory.AdoNetProvider.JET, String.Format("select * from [{0}] WHERE isnumeric( {1})", tabelle, col.ColumnName), conn)
 
