@@ -90,9 +90,6 @@ Module Baustein
             If TypeOf ctl Is TextBox Then
                 CType(ctl, TextBox).SelectAll()
             End If
-            If TypeOf ctl Is System.Windows.Forms.TextBox Then
-                CType(ctl, TextBox).SelectAll()
-            End If
         End If
         'Wenn Meldung angezeigt werden darf und eine Meldung gesetzt ist - Anzeigen
         'Anzeigen Box Exclamation

@@ -712,15 +712,13 @@ err:    Dim s As String = DATA_MDB.Substring(DATA_MDB.LastIndexOf("\") + 1)
 
         show_msg(dataBaseErrorText, Nothing, True, MsgBoxStyle.Exclamation)
         Return False
-err2:   s = DATA_MDB_RTN.Substring(DATA_MDB_RTN.LastIndexOf("\") + 1)
-        dataBaseErrorText = "Die Datenbank '" & DATA_MDB_RTN & "' "
+err2:   dataBaseErrorText = "Die Datenbank '" & DATA_MDB_RTN & "' "
         dataBaseErrorText &= vbNewLine & vbNewLine & "nicht vorhanden. Bitte in das Verzeichnis einkopieren"
         dataBaseErrorText &= vbNewLine & "bzw. im Aufrufparameter (ANWDB=) richtig eingeben."
 
         show_msg(dataBaseErrorText, Nothing, True, MsgBoxStyle.Exclamation)
         Return False
 err3:
-        s = DATA_MDB_RTN.Substring(DATA_MDB_RTN.LastIndexOf("\") + 1)
         dataBaseErrorText = "Die Datenbank '" & DATA_MDB_RTN & "' "
         dataBaseErrorText &= vbNewLine & vbNewLine & "ist ungültig oder beschädigt. Bitte aus Sicherungs-"
         dataBaseErrorText &= vbNewLine & "Kopie wiederherstellen oder im Aufrufparameter"
@@ -873,7 +871,7 @@ Err_out:
     ''' the name is not found it returns "".
     ''' </summary>
     Private Function parsecommand(ByVal cmdstr As String, ByVal srchstr As String) As String
-        Dim pos As Integer = InStr(cmdstr, Microsoft.VisualBasic.Left(srchstr, srchstr.Length))
+        Dim pos As Integer = InStr(cmdstr, srchstr)
         If pos > 0 Then
             ' The + 1 skips the character after the name, which in the parameter string is "=".
             parsecommand = Mid(cmdstr, pos + srchstr.Length + 1)
@@ -1688,7 +1686,7 @@ ende:
         'finBegin in Mandant ---------DB version -110
         Dim mulitds As New clsMultiDS("Select * from mandant where 1=2", "mandant", norrerio5Conn, False, Nothing, True)
         Dim mandant As DataTable = mulitds.DataTable("mandant")
-        If Not mulitds.DataTable("mandant").Columns.Contains("finBeg") Then
+        If Not mandant.Columns.Contains("finBeg") Then
             norrerio5Conn.CallSQL("alter table mandant add finBeg varchar(20)", True, True)
         End If
         mulitds.Add("Select * from perserg2 where 1=2", "perserg2", False, Nothing, False)

@@ -280,7 +280,6 @@
         Dim pr1 As IDataParameter = providerFactory.GetParameter(privProvider, "@sequence", SqlDbType.NVarChar, tName)
         Dim pr2 As IDataParameter = providerFactory.GetParameter(privProvider, "@sequence_id", SqlDbType.BigInt)
         pr2.Direction = ParameterDirection.Output
-        Dim rows As Long
 
         cmd.Parameters.Add(pr1)
         cmd.Parameters.Add(pr2)
@@ -292,7 +291,7 @@
                 If .Connection.State = ConnectionState.Closed Then .Connection.Open()
 
                 .CommandType = CommandType.StoredProcedure
-                rows = .ExecuteNonQuery()
+                .ExecuteNonQuery()
 
             End With
 

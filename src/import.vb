@@ -23,14 +23,11 @@ Module import
             Return Nothing
         End If
         Dim isExcel As Boolean
-        Dim isCSV As Boolean
         Dim endung As String = Path.GetExtension(impPath).ToLower
         If endung.EndsWith(".xls") Or endung.EndsWith(".xlsx") Or endung.EndsWith(".xlsb") Or endung.EndsWith(".xlsm") Then
             isExcel = True
-            isCSV = False
         Else
             isExcel = False
-            isCSV = True
         End If
         If isExcel Then
             'Prüfen, ob die Datei das Tabellenblatt Tabelle1 hat...
@@ -61,8 +58,6 @@ Module import
             dt = con.GetOleDbSchemaTable(OleDb.OleDbSchemaGuid.Tables, New Object() {Nothing, Nothing, Nothing, "TABLE"})
             'Worksheets are tablename plus a "$"symbol, so Table1 is named "Table1$" in the data table
 
-            Dim T As Integer = 0
-            Dim tables(0) As DataTable
             Application.DoEvents()
             Dim dr As DataRow
             For Each dr In dt.Rows

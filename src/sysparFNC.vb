@@ -8,7 +8,6 @@ Module sysparFNC
     ''' and leaves dtSysPar as it was.
     ''' </summary>
     Friend Sub initSysPar()
-        Dim dsSysparFill As DataSet
         Try
             If norrerio5Conn Is Nothing Then
                 MsgBox("Noch keine Datenbank geöffnet", MsgBoxStyle.Information, header)
@@ -122,7 +121,6 @@ Module sysparFNC
     Friend Sub setSysPar(ByVal name As String, ByVal param As String)
         Dim drSyspar As DataRow
         Dim dtSysparTemp As DataTable
-        Dim dsSysparFill As DataSet
         Dim dvsyspar As DataView
 
         Dim mDSUp As clsMultiDS
@@ -212,7 +210,7 @@ Module sysparFNC
             For Each drSysparAccess In dtSysparAccess.Rows
                 flagSavecodemitTyp = False
                 If drSysparAccess("Code") IsNot DBNull.Value Then
-                    Select Case (drSysparAccess("Code") & "").ToString
+                    Select Case drSysparAccess("Code") & ""
                         Case "PrognoseHinweis", "prognoseSttagHandling", "prognoseBeiJubi", "prognoseBeiATZ", "prognoseBeiLa", "prognosebeiAkt",
                             "prognoseVorStichtag", "", ""
                             If typ = "PROGNOSE" Then
