@@ -533,7 +533,6 @@ Module StartModul
         ' unreadable hprhnConn it shows a message and returns False, and dataBaseErrorText keeps
         ' that message for the caller.
         On Error GoTo err
-        'MARKE
 
         If norrerio5Conn.server = HPRDB.serverTyp.ACCESS Then
             ' Only an Access database is a file, so no file check is made for other servers.
@@ -684,7 +683,7 @@ Module StartModul
         End If
 
         If isEntwUmgebung Then
-            Call chekAktualitat()
+            Call checkAktualitaet()
         End If
         multiDs = Nothing
 
@@ -1102,8 +1101,8 @@ ende:
     End Sub
     Friend Sub convertDBto60(ByVal norrerio5Conn As clsConn)
         On Error Resume Next
-        Dim mulitds As New clsMultiDS("select * from PersTw where 1=2", "PersTw", norrerio5Conn, False, Nothing, False)
-        Dim TWTab As DataTable = mulitds.DataTable("PersTw")
+        Dim multids As New clsMultiDS("select * from PersTw where 1=2", "PersTw", norrerio5Conn, False, Nothing, False)
+        Dim TWTab As DataTable = multids.DataTable("PersTw")
         ' twj is the marker. If it exists, the jubilee table and columns are taken as already
         ' created.
         If Not TWTab.Columns.Contains("twj") Then
@@ -1115,8 +1114,8 @@ ende:
     End Sub
     Friend Sub convertDBto61(ByVal norrerio5Conn As clsConn)
         On Error Resume Next
-        Dim mulitds As New clsMultiDS("select * from Person where 1=2", "Person", norrerio5Conn, False, Nothing, False)
-        Dim ps As DataTable = mulitds.DataTable("Person")
+        Dim multids As New clsMultiDS("select * from Person where 1=2", "Person", norrerio5Conn, False, Nothing, False)
+        Dim ps As DataTable = multids.DataTable("Person")
         If Not ps.Columns.Contains("ATZRentenEintritt") Then
             norrerio5Conn.CallSQL("alter table PersErg Add Column ErgATZRentenEintritt Date", True, True)
             norrerio5Conn.CallSQL("alter table Person Add Column ATZRentenEintritt Date", True, True)
@@ -1125,8 +1124,8 @@ ende:
 
     Friend Sub convertDBto62(ByVal norrerio5Conn As clsConn)
         On Error Resume Next
-        Dim mulitds As New clsMultiDS("select * from PersErg where 1=2", "PersErg", norrerio5Conn, False, Nothing, False)
-        Dim pErg As DataTable = mulitds.DataTable("PersErg")
+        Dim multids As New clsMultiDS("select * from PersErg where 1=2", "PersErg", norrerio5Conn, False, Nothing, False)
+        Dim pErg As DataTable = multids.DataTable("PersErg")
         If Not pErg.Columns.Contains("ErgBarwertATZEinmalAufw") Then
             norrerio5Conn.CallSQL("Alter Table Person Alter Column ATZBerArt Text(5)", True, True)
             norrerio5Conn.CallSQL("alter table PersTw Add Column atzerfrckstd Single", True, True)
@@ -1140,8 +1139,8 @@ ende:
 
     Friend Sub convertDBto63(ByVal norrerio5Conn As clsConn)
         On Error Resume Next
-        Dim mulitds As New clsMultiDS("select * from PersErg where 1=2", "PersErg", norrerio5Conn, False, Nothing, False)
-        Dim pErg As DataTable = mulitds.DataTable("PersErg")
+        Dim multids As New clsMultiDS("select * from PersErg where 1=2", "PersErg", norrerio5Conn, False, Nothing, False)
+        Dim pErg As DataTable = multids.DataTable("PersErg")
         If Not pErg.Columns.Contains("ErgJubBerArt") Then
             norrerio5Conn.CallSQL("alter table PersErg Add Column ErgJubBerArt text(100)", True, True)
         End If
@@ -1149,8 +1148,8 @@ ende:
 
     Friend Sub convertDBto64(ByVal norrerio5Conn As clsConn)
         On Error Resume Next
-        Dim mulitds As New clsMultiDS("select * from Person where 1=2", "Person", norrerio5Conn, False, Nothing, False)
-        Dim ps As DataTable = mulitds.DataTable("Person")
+        Dim multids As New clsMultiDS("select * from Person where 1=2", "Person", norrerio5Conn, False, Nothing, False)
+        Dim ps As DataTable = multids.DataTable("Person")
         If Not ps.Columns.Contains("Beteiligung") Then
             norrerio5Conn.CallSQL("alter table Person Add Column Beteiligung Single", True, True)
         End If
@@ -1158,8 +1157,8 @@ ende:
 
     Friend Sub convertDBto65(ByVal norrerio5Conn As clsConn)
         On Error Resume Next
-        Dim mulitds As New clsMultiDS("select * from PersErg where 1=2", "PersErg", norrerio5Conn, False, Nothing, False)
-        Dim ps As DataTable = mulitds.DataTable("PersErg")
+        Dim multids As New clsMultiDS("select * from PersErg where 1=2", "PersErg", norrerio5Conn, False, Nothing, False)
+        Dim ps As DataTable = multids.DataTable("PersErg")
         If Not ps.Columns.Contains("ErgATZBerArt") Then
             norrerio5Conn.CallSQL("alter table PersErg Add Column ErgATZBerArt text(5)", True, True)
         End If
@@ -1187,8 +1186,8 @@ ende:
 
     Friend Sub convertDBto67(ByVal norrerio5Conn As clsConn)
         On Error Resume Next
-        Dim mulitds As New clsMultiDS("select * from mandant where 1=2", "mandant", norrerio5Conn, False, Nothing, False)
-        Dim mand As DataTable = mulitds.DataTable("mandant")
+        Dim multids As New clsMultiDS("select * from mandant where 1=2", "mandant", norrerio5Conn, False, Nothing, False)
+        Dim mand As DataTable = multids.DataTable("mandant")
         If mand.Columns.Contains("RenteAb") Then
             norrerio5Conn.CallSQL("alter table Person Alter Column RenteAb Text(10)", True, True)
             norrerio5Conn.CallSQL("alter table Mandant Alter Column RenteAb Text(10)", True, True)
@@ -1197,8 +1196,8 @@ ende:
 
     Friend Sub convertDBto68(ByVal norrerio5Conn As clsConn)
         On Error Resume Next
-        Dim mulitds As New clsMultiDS("select * from mandant where 1=2", "mandant", norrerio5Conn, False, Nothing, False)
-        Dim mand As DataTable = mulitds.DataTable("mandant")
+        Dim multids As New clsMultiDS("select * from mandant where 1=2", "mandant", norrerio5Conn, False, Nothing, False)
+        Dim mand As DataTable = multids.DataTable("mandant")
         If Not mand.Columns.Contains("Hinweis") Then
             norrerio5Conn.CallSQL("alter table Mandant add Column Hinweis Memo", True, True)
         End If
@@ -1234,8 +1233,8 @@ ende:
 
     Friend Sub convertDBto69(ByVal norrerio5Conn As clsConn)
         On Error Resume Next
-        Dim mulitds As New clsMultiDS("select * from PersErg where 1=2", "PersErg", norrerio5Conn, False, Nothing, False)
-        Dim ps As DataTable = mulitds.DataTable("PersErg")
+        Dim multids As New clsMultiDS("select * from PersErg where 1=2", "PersErg", norrerio5Conn, False, Nothing, False)
+        Dim ps As DataTable = multids.DataTable("PersErg")
         If Not ps.Columns.Contains("ErgTZfaktor") Then
             norrerio5Conn.CallSQL("alter table PersErg add Column ErgTZfaktor single", True, True)
         End If
@@ -1244,8 +1243,8 @@ ende:
     Friend Sub convertDBto74(ByVal norrerio5Conn As clsConn)
         'nicht mehr rückgängig machbar
         On Error Resume Next
-        Dim mulitds As New clsMultiDS("select * from PersErg where 1=2", "PersErg", norrerio5Conn, False, Nothing, False)
-        Dim ps As DataTable = mulitds.DataTable("PersErg")
+        Dim multids As New clsMultiDS("select * from PersErg where 1=2", "PersErg", norrerio5Conn, False, Nothing, False)
+        Dim ps As DataTable = multids.DataTable("PersErg")
         If ps.Columns.Contains("berechnungsvariante") Then
             norrerio5Conn.CallSQL("alter table PersErg alter Column berechnungsvariante Text(40)", True, True)
         End If
@@ -1253,8 +1252,8 @@ ende:
     Friend Sub convertDBto75(ByVal norrerio5Conn As clsConn)
         On Error Resume Next
         Dim wert As String
-        Dim mulitds As New clsMultiDS("select * from syspar where code='RGVorlage'", "syspar", norrerio5Conn, False, Nothing, False)
-        Dim pt As DataTable = mulitds.DataTable("syspar")
+        Dim multids As New clsMultiDS("select * from syspar where code='RGVorlage'", "syspar", norrerio5Conn, False, Nothing, False)
+        Dim pt As DataTable = multids.DataTable("syspar")
         ' Vorlage is widened to 50 characters. The mapped names below are up to 33 characters
         ' long.
         norrerio5Conn.CallSQL("alter table RGVorlagen alter column vorlage text(50)", True, False)
@@ -1642,8 +1641,8 @@ ende:
     End Sub
     Friend Sub convertDBto109()
         On Error Resume Next
-        Dim mulitds As New clsMultiDS("Select * from prognose where 1=2", "prognose", norrerio5Conn, False, Nothing, True)
-        Dim prognose As DataTable = mulitds.DataTable("prognose")
+        Dim multids As New clsMultiDS("Select * from prognose where 1=2", "prognose", norrerio5Conn, False, Nothing, True)
+        Dim prognose As DataTable = multids.DataTable("prognose")
         Dim fldInfoRow As DataRow
         Dim fldInfo As DataTable
 
@@ -1652,8 +1651,8 @@ ende:
             norrerio5Conn.CallSQL("alter table prognose add la byte", True, True)
         End If
         ' BhTarif is read in full, not with 1=2.
-        mulitds.Add("Select * from BhTarif", "BhTarif", False, Nothing, True)
-        Dim bhtarif As DataTable = mulitds.DataTable("BhTarif")
+        multids.Add("Select * from BhTarif", "BhTarif", False, Nothing, True)
+        Dim bhtarif As DataTable = multids.DataTable("BhTarif")
 
         If Not bhtarif.Columns.Contains("wam") Then
             norrerio5Conn.CallSQL("alter table BhTarif add WaM single", True, False)
@@ -1661,44 +1660,44 @@ ende:
             norrerio5Conn.CallSQL("alter table BhTarif add IrM single", True, True)
             norrerio5Conn.CallSQL("alter table BhTarif add IrW single", True, True)
         End If
-        mulitds.Add("Select * from IESchemas where 1=2", "IESchemas", False, Nothing, True)
-        Dim IESchemas As DataTable = mulitds.DataTable("IESchemas")
+        multids.Add("Select * from IESchemas where 1=2", "IESchemas", False, Nothing, True)
+        Dim IESchemas As DataTable = multids.DataTable("IESchemas")
 
         If Not IESchemas.Columns.Contains("schPersAnlegen") Then
             norrerio5Conn.CallSQL("alter table IESchemas add schPersAnlegen bit", True, True)
         End If
 
         'Achtung Versionsnummer beachten
-        mulitds.Add("Select * from FldInfo where FldNAme='VersionGerechnet'", "FldInfo", False, Nothing, False)
+        multids.Add("Select * from FldInfo where FldNAme='VersionGerechnet'", "FldInfo", False, Nothing, False)
         ' The FldInfo entry of VersionGerechnet follows the column that the 107 step moved to
         ' PersErg2, and it is excluded.
-        fldInfo = mulitds.DataTable("FldInfo")
+        fldInfo = multids.DataTable("FldInfo")
         If fldInfo.Rows.Count = 1 Then
             fldInfoRow = fldInfo.Rows(0)
             fldInfoRow("tablename") = "PersErg2"
             fldInfoRow("FldExcluded") = True
-            mulitds.Update("FldInfo")
+            multids.Update("FldInfo")
         End If
 
     End Sub
     Friend Sub convertDBto110()
         On Error Resume Next
         'finBegin in Mandant ---------DB version -110
-        Dim mulitds As New clsMultiDS("Select * from mandant where 1=2", "mandant", norrerio5Conn, False, Nothing, True)
-        Dim mandant As DataTable = mulitds.DataTable("mandant")
+        Dim multids As New clsMultiDS("Select * from mandant where 1=2", "mandant", norrerio5Conn, False, Nothing, True)
+        Dim mandant As DataTable = multids.DataTable("mandant")
         If Not mandant.Columns.Contains("finBeg") Then
             norrerio5Conn.CallSQL("alter table mandant add finBeg varchar(20)", True, True)
         End If
-        mulitds.Add("Select * from perserg2 where 1=2", "perserg2", False, Nothing, False)
-        If Not mulitds.DataTable("perserg2").Columns.Contains("ergMNTELText") Then
+        multids.Add("Select * from perserg2 where 1=2", "perserg2", False, Nothing, False)
+        If Not multids.DataTable("perserg2").Columns.Contains("ergMNTELText") Then
             norrerio5Conn.CallSQL("alter table perserg2 add ergMNTELText varchar(50)", True, False)
         End If
     End Sub
     Friend Sub convertDBto111()
         On Error Resume Next
         'ergGRVBBG,ergGRVGD,ergGRVRentenwert---------DB version -111
-        Dim mulitds As New clsMultiDS("Select * from perserg2 where 1=2", "perserg2", norrerio5Conn, False, Nothing, True)
-        Dim perserg2 As DataTable = mulitds.DataTable("perserg2")
+        Dim multids As New clsMultiDS("Select * from perserg2 where 1=2", "perserg2", norrerio5Conn, False, Nothing, True)
+        Dim perserg2 As DataTable = multids.DataTable("perserg2")
         If Not perserg2.Columns.Contains("ergGRVBBG") Then
             norrerio5Conn.CallSQL("alter table perserg2 add ergGRVBBG single", True, True)
             norrerio5Conn.CallSQL("alter table perserg2 add ergGRVGD single", True, True)
@@ -1709,8 +1708,8 @@ ende:
     Friend Sub convertDBto112()
         On Error Resume Next
         'mindesVersorgung---------DB version -112
-        Dim mulitds As New clsMultiDS("Select * from perserg2 where 1=2", "perserg2", norrerio5Conn, False, Nothing, True)
-        Dim perserg2 As DataTable = mulitds.DataTable("perserg2")
+        Dim multids As New clsMultiDS("Select * from perserg2 where 1=2", "perserg2", norrerio5Conn, False, Nothing, True)
+        Dim perserg2 As DataTable = multids.DataTable("perserg2")
         If Not perserg2.Columns.Contains("mindesVersorgung") Then
             norrerio5Conn.CallSQL("alter table perserg2 add mindesVersorgung varchar(250)", True, False)
         End If
@@ -1719,8 +1718,8 @@ ende:
     Friend Sub convertDBto113()
         On Error Resume Next
         'atzAnzZahlungen
-        Dim mulitds As New clsMultiDS("Select * from person where 1=2", "person", norrerio5Conn, False, Nothing, True)
-        Dim psPerson As DataTable = mulitds.DataTable("person")
+        Dim multids As New clsMultiDS("Select * from person where 1=2", "person", norrerio5Conn, False, Nothing, True)
+        Dim psPerson As DataTable = multids.DataTable("person")
 
         If Not psPerson.Columns.Contains("bruttoGehaltEinmal") Then
             norrerio5Conn.CallSQL("alter table person add bruttoGehaltEinmal single", True, False)
@@ -2099,26 +2098,26 @@ ende:
         End If
     End Sub
 
-    Friend Sub chekAktualitat()
+    Friend Sub checkAktualitaet()
         ' This runs only in the development environment. It reports missing current-year values of
         ' Durchschnittsentgelt and Bemessungsgrenze in the system database.
         Err.Clear()
         Dim dt As DataTable
-        Dim mulits As clsMultiDS
+        Dim multids As clsMultiDS
         If Now.Month > 6 Then
-            mulits = New clsMultiDS("Select * from Rentenwert where stichtag=" & Format(Now, "yyyyMMdd"), "Rentenwert", norrerio5SystemConn, False, Nothing, True)
-            dt = mulits.DataTable("Rentenwert")
+            multids = New clsMultiDS("Select * from Rentenwert where stichtag=" & Format(Now, "yyyyMMdd"), "Rentenwert", norrerio5SystemConn, False, Nothing, True)
+            dt = multids.DataTable("Rentenwert")
             If dt.Rows.Count = 0 Then
             End If
         End If
-        mulits = New clsMultiDS("Select * from Durchschnittsentgelt where Jahr=" & Now.Year, "Durchschnittsentgelt", norrerio5SystemConn, False, Nothing, True)
-        dt = mulits.DataTable("Durchschnittsentgelt")
+        multids = New clsMultiDS("Select * from Durchschnittsentgelt where Jahr=" & Now.Year, "Durchschnittsentgelt", norrerio5SystemConn, False, Nothing, True)
+        dt = multids.DataTable("Durchschnittsentgelt")
         If dt.Rows.Count = 0 Then
             MsgBox("Durchschnittsentgelt für " & Now.Year & " fehlt", MsgBoxStyle.Information)
         End If
 
-        mulits = New clsMultiDS("Select * from Bemessungsgrenze where Jahr=" & Now.Year, "Bemessungsgrenze", norrerio5SystemConn, False, Nothing, True)
-        dt = mulits.DataTable("Bemessungsgrenze")
+        multids = New clsMultiDS("Select * from Bemessungsgrenze where Jahr=" & Now.Year, "Bemessungsgrenze", norrerio5SystemConn, False, Nothing, True)
+        dt = multids.DataTable("Bemessungsgrenze")
         If dt.Rows.Count = 0 Then
             MsgBox("Bemessungsgrenze für " & Now.Year & " fehlt", MsgBoxStyle.Information)
         End If
