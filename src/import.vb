@@ -243,14 +243,15 @@ Module import
         Application.DoEvents()
         For Each dr In dt.Rows
             Application.DoEvents()
-            If Not col.Contains("x" & dr.Item("Persnr") & "|" & dr.Item("mandantennummer")) Then
+            Dim schluessel As String = "x" & dr.Item("Persnr") & "|" & dr.Item("mandantennummer")
+            If Not col.Contains(schluessel) Then
                 ent = New entry
                 ent.persnr = dr.Item("Persnr")
                 ent.mandant = dr.Item("mandantennummer")
                 ent.prozent = dr.Item("prozent")
-                col.Add(ent, "x" & dr.Item("Persnr") & "|" & dr.Item("mandantennummer"))
+                col.Add(ent, schluessel)
             Else
-                ent = col.Item("x" & dr.Item("Persnr") & "|" & dr.Item("mandantennummer"))
+                ent = col.Item(schluessel)
                 ent.prozent += dr.Item("prozent")
             End If
         Next
