@@ -22,13 +22,7 @@ Friend Module TestDaten
         Directory.CreateDirectory(Path.GetDirectoryName(pfad))
         File.Delete(pfad)
         Dim schema As String = If(Path.GetFileName(pfad) = "hprhn.mdb", "hprhn.sql", "norrerio5.sql")
-        Using conn As New SqliteConnection("Data Source=" & pfad & ";Pooling=False")
-            conn.Open()
-            Using cmd As SqliteCommand = conn.CreateCommand()
-                cmd.CommandText = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, schema)) & sql
-                cmd.ExecuteNonQuery()
-            End Using
-        End Using
+        abfrage(pfad, File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, schema)) & sql)
         Return pfad
     End Function
 
